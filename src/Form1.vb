@@ -106,7 +106,7 @@ Public Class Form1
             .Columns.Add("ColMaterial", "材料数")
             .Rows.Clear()
             .Columns("ColRegion").Width = 70
-            .Columns("Colnodes").Width = 70
+            .Columns("ColNodes").Width = 70
             .Columns("ColMaterial").Width = 50
         End With
 
@@ -158,9 +158,9 @@ Public Class Form1
             .Rows.Clear()
 
             .Columns("RegionNo").Width = 60
-            .Columns("Materialno").Width = 60
-            .Columns("Nrows").Width = 50
-            .Columns("Ncols").Width = 50
+            .Columns("MaterialNo").Width = 60
+            .Columns("NRows").Width = 50
+            .Columns("NCols").Width = 50
             .Columns("Ndn1").Width = 50
             .Columns("Ndn2").Width = 50
             .Columns("Ndn3").Width = 50
@@ -633,7 +633,7 @@ Public Class Form1
                 .Columns.Add("ColMaterial", "材料数")
                 .Rows.Clear()
                 .Columns("ColRegion").Width = 70
-                .Columns("Colnodes").Width = 70
+                .Columns("ColNodes").Width = 70
                 .Columns("ColMaterial").Width = 50
                 .Rows.Add(nreg, INBP, nm)
             End With
@@ -713,9 +713,9 @@ Public Class Form1
                 .Rows.Clear()
 
                 .Columns("RegionNo").Width = 60
-                .Columns("Materialno").Width = 60
-                .Columns("Nrows").Width = 50
-                .Columns("Ncols").Width = 50
+                .Columns("MaterialNo").Width = 60
+                .Columns("NRows").Width = 50
+                .Columns("NCols").Width = 50
                 .Columns("Ndn1").Width = 50
                 .Columns("Ndn2").Width = 50
                 .Columns("Ndn3").Width = 50
@@ -1917,15 +1917,15 @@ Public Class Form1
         'まず矢印の長さの倍率を決定
         '倍率は，すべての荷重のうち絶対値が最大である荷重が長さL0の矢印で表されるように決定する．
         fz = 0
-        ' Only the first nf entries of iload are scanned and drawn.
-        For j1 = 1 To nf
+        ' Only the first nload entries of iload are scanned and drawn.
+        For j1 = 1 To nload
             fx = tf(2 * iload(j1) - 1)
             fy = tf(2 * iload(j1))
             f = Math.Sqrt(fx * fx + fy * fy)
             If f > fz Then fz = f
         Next j1
         If fz <> 0.0 Then
-            For j1 = 1 To nf
+            For j1 = 1 To nload
                 a = xxg(iload(j1))
                 b = yyg(iload(j1))
                 fx = tf(2 * iload(j1) - 1)
@@ -2186,7 +2186,7 @@ Public Class Form1
         Return -1 ' not found
     End Function
     ''' <summary>
-    ''' Writes the FEM input file. The header holds np, nm, ne, nbound and nf, followed by that many
+    ''' Writes the FEM input file. The header holds np, nm, ne, nbound and nload, followed by that many
     ''' node, material, element, constraint and load lines, then a closing text line.
     ''' </summary>
     Private Sub 保存ToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles 保存ToolStripMenuItem.Click
@@ -2202,7 +2202,7 @@ Public Class Form1
             Print(2, ",  " & nm & ",  ")
             Print(2, Format(ne, ", #### ") & " , ")
             Print(2, nbound & ",  ")
-            Print(2, nf & vbCrLf)
+            Print(2, nload & vbCrLf)
 
             ' 節点情報の出力
             For i = 1 To np
@@ -2228,18 +2228,18 @@ Public Class Form1
                 Print(2, " , " & mm(i) & vbCrLf)
             Next i
 
-            ' Each constraint line holds the node, the x flag (0 or 1), the value from uu, the y
-            ' flag and the value from vv.
+            ' Each constraint line holds the node, the x flag (0 or 1), the x value from tu, the y
+            ' flag and the y value from tu.
             For i = 1 To nbound
                 Print(2, ibound(i) & ",  ")
                 Print(2, ifix(2 * ibound(i) - 1) & " , ")
-                Print(2, Format(uu(ibound(i)), "General Number") & ",  ")
+                Print(2, Format(tu(2 * ibound(i) - 1), "General Number") & ",  ")
                 Print(2, ifix(2 * ibound(i)) & ",  ")
-                Print(2, Format(vv(ibound(i)), "General Number") & vbCrLf)
+                Print(2, Format(tu(2 * ibound(i)), "General Number") & vbCrLf)
             Next i
 
             ' Each load line holds the node and its x and y components from tf.
-            For i = 1 To nf
+            For i = 1 To nload
                 Print(2, iload(i) & ",  ")
                 Print(2, tf(2 * iload(i) - 1) & ",  ")
                 Print(2, tf(2 * iload(i)) & vbCrLf)

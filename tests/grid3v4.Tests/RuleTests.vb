@@ -1,0 +1,67 @@
+Imports System.IO
+
+''' <summary>The branches the jobs rest on: data errors, the region-shape question, refused values.</summary>
+Public Class RuleTests
+    Shared Function OpenEdited(f As grid3v4.Form1, line As Integer, text As String) As List(Of String)
+        Dim lines = File.ReadAllLines(Data("TwoRegions.csv"))
+        lines(line) = text
+        Dim path = IO.Path.Combine(IO.Path.GetTempPath(), "grid3v4-bad.csv")
+        File.WriteAllLines(path, lines)
+        Return Click(f.開くToolStripMenuItem, Enter(path), Ok)
+    End Function
+
+    <Fact>
+    Sub Open_NumbersOutOfOrderShowTheirDataErrorAndStop()
+        Dim f = NewForm()
+        Assert.Equal("データエラー  （粗節点番号） ", OpenEdited(f, 4, "4, 10, 0")(1))
+        Assert.Equal(3, f.dgvNodes.Rows.Count - 1)
+        Assert.Equal(0, f.dgvRegion.Rows.Count - 1)
+        Assert.Equal("データエラー  （材料データ） ", OpenEdited(f, 20, "3, 70000, 0.33, 1")(1))
+        Assert.Equal(2, f.dgvMaterial.Rows.Count - 1)
+        f.Dispose()
+    End Sub
+
+    <Fact>
+    Sub TypedInData_AsksAboutTheShapeAndRefusesUnreadableCells()
+        Dim source = NewForm()
+        Click(source.開くToolStripMenuItem, Enter(Data("TwoRegions.csv")))
+        Dim f = NewForm()
+        For Each pair In {(source.dgvBasic, f.dgvBasic), (source.dgvNodes, f.dgvNodes), (source.dgvRegionConn, f.dgvRegionConn),
+                          (source.dgvRegion, f.dgvRegion), (source.dgvMaterial, f.dgvMaterial)}
+            For Each r In pair.Item1.Rows.Cast(Of DataGridViewRow)().Where(Function(x) Not x.IsNewRow)
+                pair.Item2.Rows.Add(r.Cells.Cast(Of DataGridViewCell)().Select(Function(c) CStr(c.Value)).ToArray())
+            Next
+        Next
+        source.Dispose()
+
+        Dim shown = Click(f.メッシュ分割ToolStripMenuItem, Press("No"), Ok)
+        Assert.Equal({"領域図形正しいですか？", "データを確認して下さい。"}, shown)
+        Assert.Equal(0, Field(f, "ne"))
+        Assert.Equal("CoarseMesh", Field(f, "DrawMode"))
+
+        f.dgvNodes.Rows(2).Cells("X").Value = "ten"
+        shown = Click(f.メッシュ分割ToolStripMenuItem, Ok, Ok)
+        Assert.StartsWith("DGV読み込み中にエラー", shown(0))
+        Assert.Equal("DGVデータの読み取りに失敗しました。", shown(1))
+        Assert.Equal(0, Field(f, "ne"))
+
+        f.dgvNodes.Rows(2).Cells("X").Value = "10"
+        Click(f.メッシュ分割ToolStripMenuItem, Press("Yes"))
+        Assert.Equal(56, Field(f, "ne"))
+        f.Dispose()
+    End Sub
+
+    <Fact>
+    Sub ValueBoxes_TextThatIsNotANumberChangesNothing()
+        Dim f = Meshed()
+        Click(f.Y方向変位拘束ToolStripMenuItem, Ok)
+        Assert.Equal("数値が不正です", Answered(Sub() RightDrag(f, Function(x, y) y = 0), Ok, Enter("abc"), Ok)(2))
+        Click(f.Xy方向荷重ToolStripMenuItem, Ok)
+        Assert.Equal("いずれかの数値が不正です", Answered(Sub() RightDrag(f, Function(x, y) y = 0), Ok, Enter("1"), Enter("x"), Ok)(3))
+        Assert.Equal(0, CType(Field(f, "ifix"), Integer()).Sum())
+        Assert.Equal(0, CType(Field(f, "tf"), Single()).Sum(Function(v) Math.Abs(v)))
+        Assert.Equal(0, Field(f, "nbound"))
+        Assert.Equal(0, Field(f, "nload"))
+        f.Dispose()
+    End Sub
+End Class
