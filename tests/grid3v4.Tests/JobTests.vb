@@ -60,8 +60,7 @@ Public Class JobTests
 
     <Fact>
     Sub Output_WritesACsvThatOpenReadsBack()
-        Dim f = NewForm()
-        Click(f.開くToolStripMenuItem, Enter(Data("TwoRegions.csv")))
+        Dim f = Opened()
         Dim path = IO.Path.Combine(IO.Path.GetTempPath(), "grid3v4-out.csv")
         File.Delete(path)
         Dim shown = Click(f.出力ToolStripMenuItem, Enter(path), Ok)
@@ -91,8 +90,7 @@ Public Class JobTests
 
     <Fact>
     Sub MeshWithNumbers_DrawsNodeAndElementNumbers()
-        Dim f = NewForm()
-        Click(f.開くToolStripMenuItem, Enter(Data("TwoRegions.csv")))
+        Dim f = Opened()
         Click(f.メッシュ分割節点番号表示ToolStripMenuItem)
         Assert.Equal(40, Field(f, "np"))
         Assert.Equal("MeshandNodeDraw", Field(f, "DrawMode"))
@@ -241,8 +239,7 @@ Public Class JobTests
 
     <Fact>
     Sub DivisionEdit_IsCarriedAcrossTheSharedSide()
-        Dim f = NewForm()
-        Click(f.開くToolStripMenuItem, Enter(Data("TwoRegions.csv")))
+        Dim f = Opened()
         f.dgvRegion.Rows(0).Cells("NRows").Value = 7
         Assert.Equal("7", CStr(f.dgvRegion.Rows(1).Cells("NRows").Value))
         Assert.Equal("4", CStr(f.dgvRegion.Rows(1).Cells("NCols").Value))

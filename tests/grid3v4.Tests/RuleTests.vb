@@ -23,8 +23,7 @@ Public Class RuleTests
 
     <Fact>
     Sub TypedInData_AsksAboutTheShapeAndRefusesUnreadableCells()
-        Dim source = NewForm()
-        Click(source.開くToolStripMenuItem, Enter(Data("TwoRegions.csv")))
+        Dim source = Opened()
         Dim f = NewForm()
         For Each pair In {(source.dgvBasic, f.dgvBasic), (source.dgvNodes, f.dgvNodes), (source.dgvRegionConn, f.dgvRegionConn),
                           (source.dgvRegion, f.dgvRegion), (source.dgvMaterial, f.dgvMaterial)}

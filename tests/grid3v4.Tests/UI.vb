@@ -93,12 +93,10 @@ Module UI
     ''' same screen mapping Form1 draws with.
     ''' </summary>
     Sub RightDrag(f As grid3v4.Form1, pick As Func(Of Single, Single, Boolean))
-        Dim xx = CType(Field(f, "xx"), Single()), yy = CType(Field(f, "yy"), Single())
         Dim xxg = CType(Field(f, "xxg"), Single()), yyg = CType(Field(f, "yyg"), Single())
         Dim zoom = CSng(Field(f, "zoomFactor")), offset = CType(Field(f, "offset"), PointF)
         Dim l = Single.MaxValue, t = Single.MaxValue, r = Single.MinValue, b = Single.MinValue
-        For i = 1 To CInt(Field(f, "np"))
-            If Not pick(xx(i), yy(i)) Then Continue For
+        For Each i In Nodes(f, pick)
             l = Math.Min(l, xxg(i) * zoom + offset.X) : r = Math.Max(r, xxg(i) * zoom + offset.X)
             t = Math.Min(t, yyg(i) * zoom + offset.Y) : b = Math.Max(b, yyg(i) * zoom + offset.Y)
         Next
@@ -107,10 +105,16 @@ Module UI
         Mouse(f, "MouseUp", MouseButtons.Right, CInt(Math.Ceiling(r)) + 3, CInt(Math.Ceiling(b)) + 3)
     End Sub
 
-    ''' <summary>Opens the test's two-region CSV through ファイル > 開く and meshes it.</summary>
-    Function Meshed() As grid3v4.Form1
+    ''' <summary>A new Form1 with the test's two-region CSV opened through ファイル > 開く.</summary>
+    Function Opened() As grid3v4.Form1
         Dim f = NewForm()
         Click(f.開くToolStripMenuItem, Enter(Data("TwoRegions.csv")))
+        Return f
+    End Function
+
+    ''' <summary>The same, meshed through メッシュ > メッシュ分割.</summary>
+    Function Meshed() As grid3v4.Form1
+        Dim f = Opened()
         Click(f.メッシュ分割ToolStripMenuItem)
         Return f
     End Function
