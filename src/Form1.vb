@@ -278,6 +278,8 @@ Public Class Form1
     End Sub
 
     Private Sub PictureBox1_MouseDown(sender As Object, e As MouseEventArgs) Handles PictureBox1.MouseDown
+        ' The wheel goes to the focused control, and a PictureBox takes no focus from a click itself.
+        PictureBox1.Focus()
         If e.Button = MouseButtons.Left Then ' 左ボタンでドラッグ移動
             isDragging = True
             dragStart = e.Location
@@ -626,6 +628,8 @@ Public Class Form1
             Input(1, INBP)
             Input(1, nm)
             With dgvBasic
+                ' Mono's grid drops the rows added below while its current cell sits on the new row.
+                .CurrentCell = Nothing
                 .AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
                 .Columns.Clear()
                 .Columns.Add("ColRegion", "領域数")
@@ -638,6 +642,7 @@ Public Class Form1
                 .Rows.Add(nreg, INBP, nm)
             End With
             With dgvNodes
+                .CurrentCell = Nothing
                 .AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
                 .Columns.Clear()
                 .Columns.Add("NodeNo", "節点番号")
@@ -665,6 +670,7 @@ Public Class Form1
                 End If
             Next i
             With dgvRegionConn
+                .CurrentCell = Nothing
                 .AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
                 .Columns.Clear()
                 .Columns.Add("RegionNo", "領域番号")
@@ -699,6 +705,7 @@ Public Class Form1
             ne = 0
             np = 0
             With dgvRegion
+                .CurrentCell = Nothing
                 .Columns.Clear()
                 .Columns.Add("RegionNo", "領域番号")
                 .Columns.Add("MaterialNo", "材料番号")
@@ -753,6 +760,7 @@ Public Class Form1
                 Exit Sub
             End If
             With dgvMaterial
+                .CurrentCell = Nothing
                 .AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
                 .Columns.Clear()
                 .Columns.Add("MaterialNo", "材料番号")

@@ -22,6 +22,18 @@ Public Class RuleTests
     End Sub
 
     <Fact>
+    Sub Open_FillsEveryGridWhileTheCurrentCellIsOnTheNewRow()
+        Dim f = NewForm()
+        For Each g In {f.dgvBasic, f.dgvNodes, f.dgvRegionConn, f.dgvRegion, f.dgvMaterial}
+            g.CurrentCell = g.Rows(g.NewRowIndex).Cells(0)
+        Next
+        Click(f.開くToolStripMenuItem, Enter(Data("TwoRegions.csv")))
+        Dim fresh = Opened()
+        Assert.Equal(JobTests.AllGrids(fresh), JobTests.AllGrids(f))
+        f.Dispose() : fresh.Dispose()
+    End Sub
+
+    <Fact>
     Sub TypedInData_AsksAboutTheShapeAndRefusesUnreadableCells()
         Dim source = Opened()
         Dim f = NewForm()

@@ -11,6 +11,10 @@ Module UI
     Private WithEvents Ticker As New Timer With {.Interval = 50}
 
     Function NewForm() As grid3v4.Form1
+        ' Mono's file dialogs reopen on the folder they last used, else on ~/Desktop, and first show a
+        ' box of their own where both are gone: start them on a folder that is always there.
+        Type.GetType("System.Windows.Forms.MWFConfig, System.Windows.Forms").
+            GetMethod("SetValue").Invoke(Nothing, {"FileDialog", "LastFolder", IO.Path.GetTempPath()})
         Dim f As New grid3v4.Form1()
         f.Show()
         Application.DoEvents()
@@ -83,9 +87,10 @@ Module UI
         Return GetType(grid3v4.Form1).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)
     End Function
 
+    ''' <summary>Raises a mouse event on PictureBox1; the wheel, as Mono does, on the control that holds the focus.</summary>
     Sub Mouse(f As grid3v4.Form1, kind As String, button As MouseButtons, x As Integer, y As Integer, Optional delta As Integer = 0)
         GetType(Control).GetMethod("On" & kind, BindingFlags.NonPublic Or BindingFlags.Instance).
-            Invoke(f.PictureBox1, {New MouseEventArgs(button, 1, x, y, delta)})
+            Invoke(If(kind = "MouseWheel", f.ActiveControl, f.PictureBox1), {New MouseEventArgs(button, 1, x, y, delta)})
     End Sub
 
     ''' <summary>
