@@ -14,7 +14,7 @@ Public Class JobTests
     End Function
 
     Shared Function AllGrids(f As grid3v4.Form1) As String
-        Return String.Join(" | ", {f.dgvBasic, f.dgvNodes, f.dgvRegionConn, f.dgvRegion, f.dgvMaterial}.Select(AddressOf Rows))
+        Return String.Join(" | ", Grids(f).Select(AddressOf Rows))
     End Function
 
     <Fact>
@@ -27,7 +27,7 @@ Public Class JobTests
                 seen = String.Join(" | ", f.Text, f.Icon IsNot Nothing,
                     String.Join(",", f.MenuStrip1.Items.Cast(Of ToolStripItem)().Select(Function(i) i.Text)),
                     String.Join(",", f.TabControl1.TabPages.Cast(Of TabPage)().Select(Function(p) p.Text)),
-                    String.Join(",", {f.dgvBasic, f.dgvNodes, f.dgvRegionConn, f.dgvRegion, f.dgvMaterial}.Select(
+                    String.Join(",", Grids(f).Select(
                         Function(g) g.Columns.Count)), f.PictureBox1.Visible)
                 f.Close()
             End Sub

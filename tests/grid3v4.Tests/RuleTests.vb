@@ -24,7 +24,7 @@ Public Class RuleTests
     <Fact>
     Sub Open_FillsEveryGridWhileTheCurrentCellIsOnTheNewRow()
         Dim f = NewForm()
-        For Each g In {f.dgvBasic, f.dgvNodes, f.dgvRegionConn, f.dgvRegion, f.dgvMaterial}
+        For Each g In Grids(f)
             g.CurrentCell = g.Rows(g.NewRowIndex).Cells(0)
         Next
         Click(f.開くToolStripMenuItem, Enter(Data("TwoRegions.csv")))
@@ -37,8 +37,7 @@ Public Class RuleTests
     Sub TypedInData_AsksAboutTheShapeAndRefusesUnreadableCells()
         Dim source = Opened()
         Dim f = NewForm()
-        For Each pair In {(source.dgvBasic, f.dgvBasic), (source.dgvNodes, f.dgvNodes), (source.dgvRegionConn, f.dgvRegionConn),
-                          (source.dgvRegion, f.dgvRegion), (source.dgvMaterial, f.dgvMaterial)}
+        For Each pair In Grids(source).Zip(Grids(f), Function(a, b) (a, b))
             For Each r In pair.Item1.Rows.Cast(Of DataGridViewRow)().Where(Function(x) Not x.IsNewRow)
                 pair.Item2.Rows.Add(r.Cells.Cast(Of DataGridViewCell)().Select(Function(c) CStr(c.Value)).ToArray())
             Next

@@ -10,15 +10,23 @@ Module UI
     Private ReadOnly Shown As New List(Of String)
     Private WithEvents Ticker As New Timer With {.Interval = 50}
 
-    Function NewForm() As grid3v4.Form1
+    Sub New()
         ' Mono's file dialogs reopen on the folder they last used, else on ~/Desktop, and first show a
         ' box of their own where both are gone: start them on a folder that is always there.
         Type.GetType("System.Windows.Forms.MWFConfig, System.Windows.Forms").
             GetMethod("SetValue").Invoke(Nothing, {"FileDialog", "LastFolder", IO.Path.GetTempPath()})
+    End Sub
+
+    Function NewForm() As grid3v4.Form1
         Dim f As New grid3v4.Form1()
         f.Show()
         Application.DoEvents()
         Return f
+    End Function
+
+    ''' <summary>The five grids, in the order of their tabs.</summary>
+    Function Grids(f As grid3v4.Form1) As DataGridView()
+        Return {f.dgvBasic, f.dgvNodes, f.dgvRegionConn, f.dgvRegion, f.dgvMaterial}
     End Function
 
     Function Data(name As String) As String
