@@ -22,7 +22,7 @@ Public Class Form1
     Dim XP(600), YP(600) As Single
     Dim XPG(600), YPG(600) As Single
     Dim MTJ(30001, 3) As Integer
-    Dim ii(30001), jj(30001), kk(30001) As Integer
+    Dim ii(40001), jj(40001), kk(40001) As Integer
     ''' <summary>
     ''' ee, pp and hh hold the 縦弾性係数, ポアソン比 and 厚さ columns by material number; mm holds the material
     ''' of each element.
@@ -550,8 +550,16 @@ Public Class Form1
         ' 1. メッシュデータ読み込み
         ClearAllVariables()
         ' Clears before reading, so a cancelled dialog leaves INBP at 0.
-        Dataread()
-        ' Exits when the dialog was cancelled, leaving the menus as they were.
+        Try
+            Dataread()
+        Catch ex As Exception
+            ' A field that will not convert stops Input with file 1 still open.
+            FileClose(1)
+            MessageBox.Show("ファイル読み込み中にエラー: " & ex.Message)
+            Exit Sub
+        End Try
+        ' Exits when the dialog was cancelled or the data had an error, leaving the menus as they
+        ' were.
         If INBP = 0 Then Exit Sub
 
         ' 3. 描画準備
@@ -665,6 +673,7 @@ Public Class Form1
                 ' grid when this check fails.
                 If i <> i1 Then
                     MsgBox("データエラー  （粗節点番号） ")
+                    INBP = 0
                     FileClose(1)
                     Exit Sub
                 End If
@@ -754,8 +763,9 @@ Public Class Form1
 
 
 
-            If nm > 11 Then
+            If nm > 10 Then
                 MsgBox("材料数エラー （材料数 =< 10 ） ")
+                INBP = 0
                 FileClose(1)
                 Exit Sub
             End If
@@ -779,6 +789,7 @@ Public Class Form1
                 ' Material numbers must also run 1, 2, 3 in order.
                 If i <> j Then
                     MsgBox("データエラー  （材料データ） ")
+                    INBP = 0
                     FileClose(1)
                     Exit Sub
                 End If
@@ -1039,6 +1050,10 @@ Public Class Form1
                             MsgBox("節点数超過エラー （節点数 =<30000 ） ")
                             Exit Sub
                         End If
+                        If ie >= mxelm Then
+                            MsgBox("要素数超過エラー （要素数 =<40000 ） ")
+                            Exit Sub
+                        End If
                         ' Every triangle takes the material of the region it came from.
                         mm(ie) = matnoArr(ireg)
                     Next
@@ -1155,7 +1170,7 @@ Public Class Form1
             If YP(i) < ymin Then ymin = YP(i)
         Next
         ' Set drawing range
-        bmax = Math.Abs(xmax - ymax)
+        bmax = Math.Abs(xmax - xmin)
         If Math.Abs(ymax - ymin) > bmax Then
             bmax = Math.Abs(ymax - ymin)
         End If
@@ -1300,7 +1315,7 @@ Public Class Form1
         Next
 
         ' 要素を節点番号の平均の小さい順に並べ替え
-        Dim z(30001) As Double
+        Dim z(40001) As Double
         ' The sort key is the mean of the three new node numbers, using floating division. Nodes
         ' 4, 5 and 9 give 6.0.
         For i = 1 To ne
@@ -1323,8 +1338,8 @@ Public Class Form1
             Next
         Next
 
-        Dim ii2(30001) As Integer, jj2(30001) As Integer, kk2(30001) As Integer
-        Dim mm2(30001) As Integer
+        Dim ii2(40001) As Integer, jj2(40001) As Integer, kk2(40001) As Integer
+        Dim mm2(40001) As Integer
 
         For i = 1 To ne
             Dim k = idx(i)
@@ -1417,6 +1432,10 @@ Public Class Form1
             g.DrawString("(" & j.ToString() & ")", numberFont, brush, x00 / 8, y00 / 8)
 
         Next
+        numberFont.Dispose()
+        brush.Dispose()
+        pen.Dispose()
+        boldPen.Dispose()
     End Sub
 
     Private Sub メッシュ分割ToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles メッシュ分割ToolStripMenuItem.Click
@@ -1552,7 +1571,7 @@ Public Class Form1
 
             Dim nmn As Integer = mm(ie)
 
-            If nmn >= 1 AndAlso nmn <= 50 Then
+            If nmn >= 1 AndAlso nmn <= 10 Then
                 g.FillPolygon(col(nmn), triangle)
             End If
 
@@ -1667,6 +1686,9 @@ Public Class Form1
 
         ' The leading spaces push the counts toward the right of the status bar.
         ToolStripStatusLabel1.Text = New String(" "c, 140) & "節点数=" & np.ToString() & " , 要素数=" & ne.ToString()
+        borderPen.Dispose()
+        infoFont.Dispose()
+        infoBrush.Dispose()
     End Sub
     ''' <summary>
     ''' Places two lines of counts 10 px from the right and top edges over a white box.
@@ -1715,6 +1737,9 @@ Public Class Form1
                 g.DrawString(Str(i), zFont, Brushes.Blue, LocX, LocY)
             End If
         Next
+        eFont.Dispose()
+        fFont.Dispose()
+        zFont.Dispose()
     End Sub
     Private Sub ElementNumberDraw(g As Graphics)
         Dim LocX, LocY As Single
@@ -1755,6 +1780,9 @@ Public Class Form1
                 g.DrawString(Str(i), zFont, Brushes.Red, LocX, LocY)
             End If
         Next
+        eFont.Dispose()
+        fFont.Dispose()
+        zFont.Dispose()
     End Sub
 
     Private Sub メッシュ分割節点番号表示ToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles メッシュ分割節点番号表示ToolStripMenuItem.Click

@@ -11,13 +11,16 @@ Public Class RuleTests
     End Function
 
     <Fact>
-    Sub Open_NumbersOutOfOrderShowTheirDataErrorAndStop()
+    Sub Open_DataErrorsShowTheirMessageAndStop()
         Dim f = NewForm()
         Assert.Equal("データエラー  （粗節点番号） ", OpenEdited(f, 4, "4, 10, 0")(1))
         Assert.Equal(3, f.dgvNodes.Rows.Count - 1)
         Assert.Equal(0, f.dgvRegion.Rows.Count - 1)
         Assert.Equal("データエラー  （材料データ） ", OpenEdited(f, 20, "3, 70000, 0.33, 1")(1))
         Assert.Equal(2, f.dgvMaterial.Rows.Count - 1)
+        Assert.StartsWith("ファイル読み込み中にエラー", OpenEdited(f, 4, "3, ten, 0")(1))
+        Click(f.開くToolStripMenuItem, Enter(Data("TwoRegions.csv")))
+        Assert.Equal(13, f.dgvNodes.Rows.Count - 1)
         f.Dispose()
     End Sub
 
@@ -58,6 +61,25 @@ Public Class RuleTests
         f.dgvNodes.Rows(2).Cells("X").Value = "10"
         Click(f.メッシュ分割ToolStripMenuItem, Press("Yes"))
         Assert.Equal(56, Field(f, "ne"))
+        f.Dispose()
+    End Sub
+
+    <Fact>
+    Sub Mesh_TakesMaterialsPastTenAndMoreElementsThanThirtyThousand()
+        Dim f = Opened()
+        f.dgvRegion.Rows(1).Cells("MaterialNo").Value = 11
+        Click(f.メッシュ分割ToolStripMenuItem)
+        Assert.True(Pixels(f, Function(c) c.ToArgb() = Color.LightBlue.ToArgb()) > 0)
+        f.dgvRegion.Rows(0).Cells("NRows").Value = 100
+        f.dgvRegion.Rows(0).Cells("NCols").Value = 100
+        f.dgvRegion.Rows(1).Cells("NCols").Value = 70
+        Click(f.メッシュ分割ToolStripMenuItem)
+        Assert.Equal({16900, 33264}, {Field(f, "np"), Field(f, "ne")})
+        f.dgvRegion.Rows(0).Cells("NRows").Value = 150
+        f.dgvRegion.Rows(0).Cells("NCols").Value = 150
+        f.dgvRegion.Rows(1).Cells("NCols").Value = 2
+        Assert.Equal("要素数超過エラー （要素数 =<40000 ） ", Click(f.メッシュ分割ToolStripMenuItem, Ok)(0))
+        Assert.Equal(40001, Field(f, "ne"))
         f.Dispose()
     End Sub
 
