@@ -13,22 +13,22 @@ Public Class Form1
     ''' <summary>
     ''' Model coordinates of mesh nodes, by node number.
     ''' </summary>
-    Dim xx(30001), yy(30001) As Single
+    Dim xx(mxnd), yy(mxnd) As Single
     ''' <summary>
     ''' Pixel positions of the same nodes at zoom 1, set by ScaleSet; Paint adds pan and zoom on
     ''' top.
     ''' </summary>
-    Dim xxg(30001), yyg(30001) As Single
+    Dim xxg(mxnd), yyg(mxnd) As Single
     Dim XP(600), YP(600) As Single
     Dim XPG(600), YPG(600) As Single
     Dim MTJ(30001, 3) As Integer
-    Dim ii(40001), jj(40001), kk(40001) As Integer
+    Dim ii(mxelm), jj(mxelm), kk(mxelm) As Integer
     ''' <summary>
     ''' ee, pp and hh hold the 縦弾性係数, ポアソン比 and 厚さ columns by material number; mm holds the material
     ''' of each element.
     ''' </summary>
     Dim ee(40001), pp(40001) As Single
-    Dim hh(40001) As Single, mm(40001) As Integer
+    Dim hh(40001) As Single, mm(mxelm) As Integer
     Dim name0 As String
 
     Dim INBP As Integer
@@ -47,7 +47,7 @@ Public Class Form1
     ''' layout.
     ''' </summary>
     Dim ifix(60002) As Integer
-    Dim uu(30001), vv(30001) As Single
+    Dim uu(mxnd), vv(mxnd) As Single
 
     Dim np, ne, nm, np2 As Integer
 
@@ -61,7 +61,7 @@ Public Class Form1
     ''' <summary>
     ''' Lists of node numbers; only the first nbound and nload entries are in use.
     ''' </summary>
-    Dim ibound(30001), iload(30001) As Integer
+    Dim ibound(mxnd), iload(mxnd) As Integer
     Dim nbound As Integer = 0
     Dim nload As Integer = 0
 
@@ -87,8 +87,8 @@ Public Class Form1
         Me.DoubleBuffered = True
         ' The designer does not list MouseWheel for a PictureBox, so the handler is attached here.
         AddHandler PictureBox1.MouseWheel, AddressOf PictureBox1_MouseWheel
-        ' 4 is PictureBoxSizeMode.Zoom. It affects only an assigned Image, not what Paint draws.
-        PictureBox1.SizeMode = 4
+        ' Zoom affects only an assigned Image, not what Paint draws.
+        PictureBox1.SizeMode = PictureBoxSizeMode.Zoom
         メッシュToolStripMenuItem.Enabled = True
         変位拘束ToolStripMenuItem.Enabled = False
         荷重ToolStripMenuItem.Enabled = False
@@ -204,7 +204,7 @@ Public Class Form1
         PictureBox1.Width = Me.ClientSize.Width - PictureBox1.Left - margin2
         PictureBox1.Height = Me.ClientSize.Height - margin
 
-        PictureBox1.SizeMode = 4
+        PictureBox1.SizeMode = PictureBoxSizeMode.Zoom
     End Sub
 
     Private Sub PictureBox1_Paint(sender As Object, e As PaintEventArgs) Handles PictureBox1.Paint
@@ -1224,10 +1224,10 @@ Public Class Form1
         ' the new numbers. ifix, tu and tf are indexed by node number and are not touched here, so
         ' constraints or loads entered before a new mesh still refer to the old numbering.
         Dim i As Integer, j As Integer
-        Dim adj(30001) As List(Of Integer)        ' 隣接リスト
-        Dim degree(30001) As Integer       ' 各節点の次数
-        Dim visited(30001) As Boolean      ' 訪問済みフラグ
-        Dim order(30001) As Integer        ' 置き換え前番号を新番号に対応づける
+        Dim adj(mxnd) As List(Of Integer)        ' 隣接リスト
+        Dim degree(mxnd) As Integer       ' 各節点の次数
+        Dim visited(mxnd) As Boolean      ' 訪問済みフラグ
+        Dim order(mxnd) As Integer        ' 置き換え前番号を新番号に対応づける
         Dim temp1 As New List(Of Integer)             ' 順序付きノードリスト
 
         ' 隣接リスト・次数の初期化
@@ -1315,7 +1315,7 @@ Public Class Form1
         Next
 
         ' 要素を節点番号の平均の小さい順に並べ替え
-        Dim z(40001) As Double
+        Dim z(mxelm) As Double
         ' The sort key is the mean of the three new node numbers, using floating division. Nodes
         ' 4, 5 and 9 give 6.0.
         For i = 1 To ne
@@ -1338,8 +1338,8 @@ Public Class Form1
             Next
         Next
 
-        Dim ii2(40001) As Integer, jj2(40001) As Integer, kk2(40001) As Integer
-        Dim mm2(40001) As Integer
+        Dim ii2(mxelm) As Integer, jj2(mxelm) As Integer, kk2(mxelm) As Integer
+        Dim mm2(mxelm) As Integer
 
         For i = 1 To ne
             Dim k = idx(i)
@@ -1357,7 +1357,7 @@ Public Class Form1
 
         ' 節点座標も新しい順に更新
 
-        Dim xx2(30001) As Single, yy2(30001) As Single
+        Dim xx2(mxnd) As Single, yy2(mxnd) As Single
         For i = 1 To np
             xx2(order(i)) = xx(i)
             yy2(order(i)) = yy(i)
