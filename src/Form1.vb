@@ -584,16 +584,6 @@ Public Class Form1
         'ファイルオープン属性
 
         Dim q(9) As Object
-        Dim qq(9) As Object
-        Dim x(601, 601) As Object
-        Dim y(601, 601) As Object
-        Dim z(601, 601) As Object
-        Dim w(4) As Integer
-
-        Dim mat(30001) As Integer
-        Dim bpx(30001) As Single
-        Dim bpy(30001) As Single
-        Dim a(5, 5) As Integer
 
         Dim i, i1, j, j1, m As Integer
 
@@ -810,7 +800,6 @@ Public Class Form1
         Dim qq(9) As Object
         ' 8節点アイソパラメトリック形状関数
         Dim shp(9) As Object
-        Dim shq(9) As Object
         ' 領域内格子点の節点番号と座標
         Dim zg(601, 601) As Object
         Dim yg(601, 601) As Object
@@ -1022,9 +1011,9 @@ Public Class Form1
                         End If
                         ' The node-number gap plus one along each triangle edge. Nodes 7, 12 and 9
                         ' give 6, 4 and 3, so maxBand becomes at least 6.
-                        Pnl(1) = Int(Math.Abs(xy0(n1) - xy0(n2))) + 1
-                        Pnl(2) = Int(Math.Abs(xy0(n2) - xy0(n3))) + 1
-                        Pnl(3) = Int(Math.Abs(xy0(n1) - xy0(n3))) + 1
+                        Pnl(1) = Math.Abs(xy0(n1) - xy0(n2)) + 1
+                        Pnl(2) = Math.Abs(xy0(n2) - xy0(n3)) + 1
+                        Pnl(3) = Math.Abs(xy0(n1) - xy0(n3)) + 1
                         For m = 1 To 3
                             If Pnl(m) > maxBand Then maxBand = Pnl(m)
                         Next
@@ -1532,8 +1521,6 @@ Public Class Form1
     End Function
 
     Private Sub MeshDraw(g As Graphics)
-        Dim borderPen As New Pen(Color.Black, 1.5)
-
         ' Clear wipes the whole surface, so anything drawn earlier in the same paint is lost; the
         ' number and boundary routines run after this one.
         g.Clear(Color.White)
@@ -1670,25 +1657,8 @@ Public Class Form1
 
             Next
         End If
-        Dim infoFont As New Font("MS UI Gothic", 8)
-        Dim infoBrush As New SolidBrush(Color.Black)
-
-        Dim info1 As String = "要素数 = " & ne.ToString()
-        Dim info2 As String = "節点数 = " & np.ToString()
-
-        ' 文字列サイズを測る（描画前に計算する）
-        Dim size1 As SizeF = g.MeasureString(info1, infoFont)
-        Dim size2 As SizeF = g.MeasureString(info2, infoFont)
-
-        Dim width0 As Single = PictureBox1.Width
-        Dim size0 As Single = Math.Max(size1.Width, size2.Width)
-        Dim height As Single = size1.Height
-
         ' The leading spaces push the counts toward the right of the status bar.
         ToolStripStatusLabel1.Text = New String(" "c, 140) & "節点数=" & np.ToString() & " , 要素数=" & ne.ToString()
-        borderPen.Dispose()
-        infoFont.Dispose()
-        infoBrush.Dispose()
     End Sub
     ''' <summary>
     ''' Places two lines of counts 10 px from the right and top edges over a white box.
@@ -1906,7 +1876,7 @@ Public Class Form1
         Dim a As Single, b As Single, cx As Single, cy As Single, dx As Single, dy As Single, ex As Single, ey As Single
         Dim j1 As Integer, nx As Integer, ny As Integer
         Dim fx As Single, fy As Single, fz As Single, f As Single
-        Dim theta As Single, Ha1x As Single, Ha1y As Single, Ha2x As Single, Ha2y As Single
+        Dim theta As Single
 
         ' L0 is the arrow length for the largest load, and L00 the constraint-mark size. L00 is
         ' reused below for each arrow's length.
@@ -2014,7 +1984,6 @@ Public Class Form1
                     writer.WriteLine($"{nRegions}, {nNodes}, {nMaterials}")
 
                     ' --- Nodes テーブル ---
-                    Dim nodeHeaders = dgvNodes.Columns.Cast(Of DataGridViewColumn)().Select(Function(c) c.HeaderText)
                     For Each row As DataGridViewRow In dgvNodes.Rows
                         If row.IsNewRow Then Continue For
                         Dim cells = row.Cells.Cast(Of DataGridViewCell)().Select(Function(c) If(c.Value?.ToString(), ""))
@@ -2024,7 +1993,6 @@ Public Class Form1
                     Next
 
                     ' --- Region connection data テーブル ---
-                    Dim connHeaders = dgvRegionConn.Columns.Cast(Of DataGridViewColumn)().Select(Function(c) c.HeaderText)
                     For Each row As DataGridViewRow In dgvRegionConn.Rows
                         If row.IsNewRow Then Continue For
                         Dim cells = row.Cells.Cast(Of DataGridViewCell)().Select(Function(c) If(c.Value?.ToString(), ""))
@@ -2032,7 +2000,6 @@ Public Class Form1
                     Next
 
                     ' --- Region division data テーブル ---
-                    Dim regionHeaders = dgvRegion.Columns.Cast(Of DataGridViewColumn)().Select(Function(c) c.HeaderText)
                     For Each row As DataGridViewRow In dgvRegion.Rows
                         If row.IsNewRow Then Continue For
                         Dim cells = row.Cells.Cast(Of DataGridViewCell)().Select(Function(c) If(c.Value?.ToString(), ""))
@@ -2040,7 +2007,6 @@ Public Class Form1
                     Next
 
                     ' --- Material テーブル ---
-                    Dim matHeaders = dgvMaterial.Columns.Cast(Of DataGridViewColumn)().Select(Function(c) c.HeaderText)
                     For Each row As DataGridViewRow In dgvMaterial.Rows
                         If row.IsNewRow Then Continue For
                         Dim cells = row.Cells.Cast(Of DataGridViewCell)().Select(Function(c) If(c.Value?.ToString(), ""))
