@@ -341,7 +341,7 @@ Public Class Form1
                 End If
             Next
 
-            ' 結果の出力例
+            ' 選択結果の表示
             If selectedNodes.Count > 0 Then
                 MessageBox.Show("選択された節点番号：" & vbCrLf &
                         String.Join(", ", selectedNodes),
@@ -547,7 +547,7 @@ Public Class Form1
         ' For a model read from a file, the mesh handlers skip the coarse preview and its
         ' confirmation.
         Fileflag = True
-        ' 1. メッシュデータ読み込み
+        ' メッシュデータ読み込み
         ClearAllVariables()
         ' Clears before reading, so a cancelled dialog leaves INBP at 0.
         Try
@@ -562,10 +562,10 @@ Public Class Form1
         ' were.
         If INBP = 0 Then Exit Sub
 
-        ' 3. 描画準備
+        ' 描画準備
         ScaleSet()
 
-        ' 4. PictureBox1 に描画
+        ' PictureBox1 に描画
         DrawMode = "CoarseMesh"
         PictureBox1.Invalidate()
         メッシュToolStripMenuItem.Enabled = True
@@ -1217,7 +1217,7 @@ Public Class Form1
         Dim degree(mxnd) As Integer       ' 各節点の次数
         Dim visited(mxnd) As Boolean      ' 訪問済みフラグ
         Dim order(mxnd) As Integer        ' 置き換え前番号を新番号に対応づける
-        Dim temp1 As New List(Of Integer)             ' 順序付きノードリスト
+        Dim visitOrder As New List(Of Integer)             ' 順序付きノードリスト
 
         ' 隣接リスト・次数の初期化
         For i = 1 To np
@@ -1263,7 +1263,7 @@ Public Class Form1
 
                 While queue.Count > 0
                     Dim current = queue.Dequeue()
-                    temp1.Add(current)
+                    visitOrder.Add(current)
 
                     ' 隣接節点を次数順にソート
                     Dim neighbors = adj(current).Where(Function(x) visited(x) = False).ToList()
@@ -1285,13 +1285,13 @@ Public Class Form1
 
         ' Reverse (CM-R)
 
-        temp1.Reverse()
+        visitOrder.Reverse()
 
         ' 新しい番号を作成
-        For i = 0 To temp1.Count - 1
+        For i = 0 To visitOrder.Count - 1
             ' order maps an old number to a new one. For example, a visiting order of 5, 3, 8, 1
             ' is reversed to 1, 8, 3, 5, giving order(1)=1, order(8)=2, order(3)=3 and order(5)=4.
-            order(temp1(i)) = i + 1
+            order(visitOrder(i)) = i + 1
         Next
 
         ' 要素節点番号を新しい番号に変更
@@ -1812,7 +1812,7 @@ Public Class Form1
             ibound(i) = 0
         Next i
 
-        ' 参考: nfix、nboundもリセット（使い方によって）
+        ' nfix、nboundもリセット
         nfix = 0
         nbound = 0
         ' -- 再描画 --
@@ -1827,7 +1827,7 @@ Public Class Form1
             ' The bound check stops at the end of iload while tf is still cleared up to 2·np.
             If i <= UBound(iload) Then iload(i) = 0
         Next i
-        ' 参考: nf、nloadもリセット（使い方によって）
+        ' nf、nloadもリセット
         nf = 0
         nload = 0
         ' -- 再描画 --
